@@ -183,9 +183,8 @@ Public Class Saver
 
         If My.Settings.ShowFramerate Then
             Dim SemiBlack = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
-            ' e.g. 40 ms gives 25; a TotalRenderTime of 0 gives infinity, which does not convert
-            ' to Integer.
-            Dim CurrentFramerate As Integer = 1000 / Main.TotalRenderTime
+            ' The +1 avoids division by zero; e.g. 39 ms gives 1000 / 40 = 25.
+            Dim CurrentFramerate As Integer = 1000 / (Main.TotalRenderTime + 1)
             e.Graphics.FillRectangle(SemiBlack, 0, 0, 100, 15)
             e.Graphics.DrawString("Frame rate: " + CurrentFramerate.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 0)
             e.Graphics.FillRectangle(SemiBlack, 0, 15, 100, 15)

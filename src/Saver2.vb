@@ -140,8 +140,8 @@ Public Class Saver2
             DelEnemy()
         End If
 
-        ' The overlay is drawn only while ShowFramerate is off.
-        If Not My.Settings.ShowFramerate Then
+        ' The overlay is drawn only while ShowFramerate is on.
+        If My.Settings.ShowFramerate Then
             Dim SemiBlackBrush = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
             e.Graphics.FillRectangle(SemiBlackBrush, 0, 0, 100, 15)
             e.Graphics.DrawString("Frame rate: " + CurrentFramerate.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 0)
@@ -150,7 +150,7 @@ Public Class Saver2
             e.Graphics.FillRectangle(SemiBlackBrush, 0, 30, 100, 15)
             e.Graphics.DrawString("Render time: " + s2.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
             e.Graphics.FillRectangle(SemiBlackBrush, 0, 45, 100, 15)
-            e.Graphics.DrawString("Time scale: " + Me.Bounds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
+            e.Graphics.DrawString("Time scale: " + newspeed.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
 
             tickerposition -= 1
             Dim msg = "GMA Screen Saver by Jan Example. Many many thanks to Anna Sample, Lisa Demo and Tom Test for the effort they put into this"
