@@ -86,6 +86,7 @@ Public Class Saver
         ' Captured in the constructor, before the form is shown, so the image holds the desktop
         ' under this monitor for transparent mode.
         g.CopyFromScreen(_bounds.X, _bounds.Y, 0, 0, New Size(_bounds.Width, _bounds.Height), CopyPixelOperation.SourceCopy)
+        g.Dispose()
         ' make the background transparent (used in 'transparent' mode only)
         ' !!! ISSUES WITH i5 !!!
         Dim remap = New Imaging.ColorMap()
@@ -100,12 +101,14 @@ Public Class Saver
         g = Graphics.FromImage(source)
         g.Clear(Color.Transparent)
         g.DrawImage(loadimg, 0, 0)
+        g.Dispose()
         sourceflip = New Bitmap(loadimg.Width, loadimg.Height, Imaging.PixelFormat.Format32bppPArgb)
         g = Graphics.FromImage(sourceflip)
         g.Clear(Color.Transparent)
         ' A negative destination width starting at the right edge draws the sheet mirrored
         ' horizontally.
         g.DrawImage(loadimg, loadimg.Width, 0, -loadimg.Width, loadimg.Height)
+        g.Dispose()
 
         ' Runs MinItems + 1 times; Me.Width and Me.Height are still the designer size here,
         ' because the monitor bounds are applied in Activated.
@@ -202,6 +205,7 @@ Public Class Saver
             If (tickerposition < -w.Width) Then tickerposition = Me.Bounds.Width
             e.Graphics.FillRectangle(SemiBlack, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
             e.Graphics.DrawString(msg, SystemFonts.DefaultFont, Brushes.Black, tickerposition, Me.Bounds.Height - 15)
+            SemiBlack.Dispose()
         End If
     End Sub
 
@@ -214,10 +218,13 @@ Public Class Saver
 
     Private Sub Main_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' And binds tighter than Or, so the point is stored when none is recorded yet (a real
-        ' position of 0,0 counts as none) or when it equals the current one.
+        ' position of 0,0 counts as none) or when it equals the current one; any other position
+        ' ends the application, as a key does.
         If (MouseXY.IsEmpty Or MouseXY.X = e.X And MouseXY.Y = e.Y) Then
             MouseXY.X = e.X
             MouseXY.Y = e.Y
+        Else
+            Application.Exit()
         End If
     End Sub
 

@@ -159,6 +159,7 @@ Public Class Saver2
             If (tickerposition < -w.Width) Then tickerposition = Me.Bounds.Width
             e.Graphics.FillRectangle(SemiBlackBrush, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
             e.Graphics.DrawString(msg, SystemFonts.DefaultFont, Brushes.Black, tickerposition, Me.Bounds.Height - 15)
+            SemiBlackBrush.Dispose()
         End If
     End Sub
     Public Sub New(ByVal _bounds As Rectangle, ByVal loadimg As Bitmap, ByVal enemylist As ArrayList)
@@ -183,6 +184,7 @@ Public Class Saver2
         Dim g = Graphics.FromImage(background)
         ' Taken before the form is shown, so it holds the desktop under this monitor.
         g.CopyFromScreen(_bounds.X, _bounds.Y, 0, 0, New Size(_bounds.Width, _bounds.Height), CopyPixelOperation.SourceCopy)
+        g.Dispose()
         ' make the background transparent (used in 'transparent' mode only)
         ' !!! ISSUES WITH i5 !!!
         Dim remap = New Imaging.ColorMap()
@@ -200,12 +202,14 @@ Public Class Saver2
         g.Clear(Color.Transparent)
         ' The remap turns magenta pixels transparent in this copy.
         g.DrawImage(loadimg, New Rectangle(0, 0, loadimg.Width, loadimg.Height), 0.0F, 0.0F, CSng(loadimg.Width), CSng(loadimg.Height), GraphicsUnit.Pixel, attributes)
+        g.Dispose()
         sourceflip = New Bitmap(loadimg.Width, loadimg.Height, Imaging.PixelFormat.Format32bppPArgb)
         g = Graphics.FromImage(sourceflip)
         g.Clear(Color.Transparent)
         ' A negative source width starting at the right edge mirrors the sheet, with magenta
         ' removed as in the unflipped copy.
         g.DrawImage(loadimg, New Rectangle(0, 0, loadimg.Width, loadimg.Height), loadimg.Width, 0, -loadimg.Width, loadimg.Height, GraphicsUnit.Pixel, attributes)
+        g.Dispose()
 
         ' Adds MinItems + 1 sprites, placed against the designer size because the bounds are only
         ' set in Activated.
@@ -225,10 +229,12 @@ Public Class Saver2
     
     Private Sub Main_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' And binds tighter than Or; the point is stored when empty (a real 0,0 counts as empty)
-        ' or unchanged.
+        ' or unchanged, and a move elsewhere ends the application.
         If (MouseXY.IsEmpty Or MouseXY.X = e.X And MouseXY.Y = e.Y) Then
             MouseXY.X = e.X
             MouseXY.Y = e.Y
+        Else
+            Application.Exit()
         End If
     End Sub
 End Class

@@ -64,6 +64,16 @@ Public Class MainTests
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window, {New KeyEventArgs(Keys.A)})
     End Sub
 
+    ''' <summary>
+    ''' Moves the mouse over the window and then elsewhere, which ends the program at once.
+    ''' </summary>
+    Private Shared Sub MoveMouse(ByVal window As Form)
+        Dim move = GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance)
+        move.Invoke(window, {New MouseEventArgs(MouseButtons.None, 0, 10, 10, 0)})
+        move.Invoke(window, {New MouseEventArgs(MouseButtons.None, 0, 20, 10, 0)})
+        Assert.Empty(Application.OpenForms)
+    End Sub
+
     Private Shared Function ItemCount(ByVal window As Form) As Integer
         Return CType(window.GetType().GetField("enemies", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(window), ArrayList).Count
     End Function
@@ -172,7 +182,7 @@ Public Class MainTests
         RunMain(Of Saver)({"/s"}, 1000,
             Sub(window)
                 Assert.Equal(Settings.MinItems, ItemCount(window))
-                PressKey(window)
+                MoveMouse(window)
             End Sub)
     End Sub
 
@@ -192,5 +202,6 @@ Public Class MainTests
                 Assert.True(ShowsInfo(window))
                 PressKey(window)
             End Sub)
+        RunMain(Of Saver2)({"/s"}, 500, AddressOf MoveMouse)
     End Sub
 End Class
