@@ -185,16 +185,16 @@ Public Class Saver
         RenderTime = s2.ElapsedMilliseconds
 
         If My.Settings.ShowFramerate Then
-            Dim SemiBlack = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
+            Dim SemiWhiteBrush = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
             ' The +1 avoids division by zero; e.g. 39 ms gives 1000 / 40 = 25.
             Dim CurrentFramerate As Integer = 1000 / (Main.TotalRenderTime + 1)
-            e.Graphics.FillRectangle(SemiBlack, 0, 0, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 0, 100, 15)
             e.Graphics.DrawString("Frame rate: " + CurrentFramerate.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 0)
-            e.Graphics.FillRectangle(SemiBlack, 0, 15, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 15, 100, 15)
             e.Graphics.DrawString("Item count: " + enemies.Count.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 15)
-            e.Graphics.FillRectangle(SemiBlack, 0, 30, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 30, 100, 15)
             e.Graphics.DrawString("Render time: " + s2.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
-            e.Graphics.FillRectangle(SemiBlack, 0, 45, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 45, 100, 15)
             e.Graphics.DrawString("Time scale: " + newspeed.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
 
             ' The credits move one pixel per paint, so the scroll speed follows the paint rate.
@@ -203,9 +203,9 @@ Public Class Saver
             Dim w = e.Graphics.MeasureString(msg, SystemFonts.DefaultFont)
             ' Wraps to the right edge only once the whole text is off the left.
             If (tickerposition < -w.Width) Then tickerposition = Me.Bounds.Width
-            e.Graphics.FillRectangle(SemiBlack, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
             e.Graphics.DrawString(msg, SystemFonts.DefaultFont, Brushes.Black, tickerposition, Me.Bounds.Height - 15)
-            SemiBlack.Dispose()
+            SemiWhiteBrush.Dispose()
         End If
     End Sub
 

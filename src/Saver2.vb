@@ -142,14 +142,14 @@ Public Class Saver2
 
         ' The overlay is drawn only while ShowFramerate is on.
         If My.Settings.ShowFramerate Then
-            Dim SemiBlackBrush = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
-            e.Graphics.FillRectangle(SemiBlackBrush, 0, 0, 100, 15)
+            Dim SemiWhiteBrush = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 0, 100, 15)
             e.Graphics.DrawString("Frame rate: " + CurrentFramerate.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 0)
-            e.Graphics.FillRectangle(SemiBlackBrush, 0, 15, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 15, 100, 15)
             e.Graphics.DrawString("Item count: " + enemies.Count.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 15)
-            e.Graphics.FillRectangle(SemiBlackBrush, 0, 30, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 30, 100, 15)
             e.Graphics.DrawString("Render time: " + s2.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
-            e.Graphics.FillRectangle(SemiBlackBrush, 0, 45, 100, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, 45, 100, 15)
             e.Graphics.DrawString("Time scale: " + newspeed.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
 
             tickerposition -= 1
@@ -157,9 +157,9 @@ Public Class Saver2
             Dim w = e.Graphics.MeasureString(msg, SystemFonts.DefaultFont)
             ' Wraps to the right edge once fully off the left; it moves one pixel per paint.
             If (tickerposition < -w.Width) Then tickerposition = Me.Bounds.Width
-            e.Graphics.FillRectangle(SemiBlackBrush, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
+            e.Graphics.FillRectangle(SemiWhiteBrush, 0, Me.Bounds.Height - 15, Me.Bounds.Width, 15)
             e.Graphics.DrawString(msg, SystemFonts.DefaultFont, Brushes.Black, tickerposition, Me.Bounds.Height - 15)
-            SemiBlackBrush.Dispose()
+            SemiWhiteBrush.Dispose()
         End If
     End Sub
     Public Sub New(ByVal _bounds As Rectangle, ByVal loadimg As Bitmap, ByVal enemylist As ArrayList)
