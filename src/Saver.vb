@@ -7,7 +7,7 @@ Public Class Saver
     Dim r As Random
     Dim lastTime As Integer
     Dim tickerposition As Integer
-    Private s2 As Stopwatch = New Stopwatch
+    Private renderwatch As Stopwatch = New Stopwatch
     Private _rendertime As Long
     Dim frametime As Integer = 100
 
@@ -150,8 +150,8 @@ Public Class Saver
         ' Each paint moves sprites by the Speed setting times their velocity, regardless of
         ' elapsed time.
         newspeed = My.Settings.Speed
-        s2.Reset()
-        s2.Start()
+        renderwatch.Reset()
+        renderwatch.Start()
         Dim e2 As Enemy
         Dim source_rect As Rectangle
         For Each e2 In enemies
@@ -180,9 +180,9 @@ Public Class Saver
             End If
         Next
 
-        s2.Stop()
+        renderwatch.Stop()
         ' Covers moving and drawing the sprites only; the overlay below is excluded.
-        RenderTime = s2.ElapsedMilliseconds
+        RenderTime = renderwatch.ElapsedMilliseconds
 
         If My.Settings.ShowFramerate Then
             Dim SemiWhiteBrush = New SolidBrush(Color.FromArgb(150, 255, 255, 255))
@@ -193,7 +193,7 @@ Public Class Saver
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 15, 100, 15)
             e.Graphics.DrawString("Item count: " + enemies.Count.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 15)
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 30, 100, 15)
-            e.Graphics.DrawString("Render time: " + s2.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
+            e.Graphics.DrawString("Render time: " + renderwatch.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 45, 100, 15)
             e.Graphics.DrawString("Time scale: " + newspeed.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
 

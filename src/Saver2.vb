@@ -10,8 +10,8 @@ Public Class Saver2
     Dim r As Random
     Dim lastTime As Integer
     Dim tickerposition As Integer
-    Private s As New Stopwatch
-    Private s2 As New Stopwatch
+    Private framewatch As New Stopwatch
+    Private renderwatch As New Stopwatch
 
     Dim frametime As Integer = 100
 
@@ -89,19 +89,20 @@ Public Class Saver2
     End Sub
 
     Private Sub Saver_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        ' s runs from paint to paint, overlay included, so it measures the full frame interval.
-        s.Stop()
-        Dim CurrentTime = s.ElapsedMilliseconds
+        ' framewatch runs from paint to paint, overlay included, so it measures the full frame
+        ' interval.
+        framewatch.Stop()
+        Dim CurrentTime = framewatch.ElapsedMilliseconds
         ' Movement is time-based, with speeds given per 25 ms; e.g. 50 ms since the last paint at
         ' Speed 1 gives a scale of 2.
-        Dim newspeed As Single = s.ElapsedMilliseconds / 25 * My.Settings.Speed
-        ' On the first paint s has never run, so elapsed is 0 and the scale falls back to 1; a
-        ' Speed of 0 also ends up here.
+        Dim newspeed As Single = framewatch.ElapsedMilliseconds / 25 * My.Settings.Speed
+        ' On the first paint framewatch has never run, so elapsed is 0 and the scale falls back
+        ' to 1; a Speed of 0 also ends up here.
         If (newspeed <= 0) Then newspeed = 1 ' prevent weird glitches in GUI Config
-        s.Reset()
-        s.Start()
-        s2.Reset()
-        s2.Start()
+        framewatch.Reset()
+        framewatch.Start()
+        renderwatch.Reset()
+        renderwatch.Start()
 
         Dim e2 As Enemy
         Dim source_rect As Rectangle
@@ -129,7 +130,7 @@ Public Class Saver2
             End If
         Next
 
-        s2.Stop()
+        renderwatch.Stop()
         ' The +1 avoids division by zero; e.g. 39 ms gives 1000 / 40 = 25.
         Dim CurrentFramerate As Integer = 1000 / (CurrentTime + 1)
         ' At most one sprite is added or removed per paint, and a rate exactly at MinFramerate
@@ -148,7 +149,7 @@ Public Class Saver2
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 15, 100, 15)
             e.Graphics.DrawString("Item count: " + enemies.Count.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 15)
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 30, 100, 15)
-            e.Graphics.DrawString("Render time: " + s2.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
+            e.Graphics.DrawString("Render time: " + renderwatch.ElapsedMilliseconds.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 30)
             e.Graphics.FillRectangle(SemiWhiteBrush, 0, 45, 100, 15)
             e.Graphics.DrawString("Time scale: " + newspeed.ToString, SystemFonts.DefaultFont, Brushes.Black, 0, 45)
 
