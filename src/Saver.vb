@@ -116,7 +116,7 @@ Public Class Saver
             AddEnemy()
         Next
 
-        AddHandler Me.MouseMove, AddressOf Main_MouseMove
+        AddHandler Me.MouseMove, AddressOf Saver_MouseMove
     End Sub
 
 
@@ -212,11 +212,11 @@ Public Class Saver
     ''' <summary>
     ''' Any key ends the application, not just this form.
     ''' </summary>
-    Private Sub Main_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Saver_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Application.Exit()
     End Sub
 
-    Private Sub Main_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Saver_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' And binds tighter than Or, so the point is stored when none is recorded yet (a real
         ' position of 0,0 counts as none) or when it equals the current one; any other position
         ' ends the application, as a key does.

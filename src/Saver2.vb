@@ -78,17 +78,17 @@ Public Class Saver2
         End If
     End Sub
 
-    Private Sub Saver_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub Saver2_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Me.Left = screenbounds.X
         Me.Top = screenbounds.Y
         Me.Width = screenbounds.Width
         Me.Height = screenbounds.Height
     End Sub
 
-    Private Sub Saver_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+    Private Sub Saver2_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
     End Sub
 
-    Private Sub Saver_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
+    Private Sub Saver2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' framewatch runs from paint to paint, overlay included, so it measures the full frame
         ' interval.
         framewatch.Stop()
@@ -218,17 +218,17 @@ Public Class Saver2
             AddEnemy()
         Next
 
-        AddHandler Me.MouseMove, AddressOf Main_MouseMove
+        AddHandler Me.MouseMove, AddressOf Saver2_MouseMove
     End Sub
 
     ''' <summary>
     ''' Any key ends the application, not just this form.
     ''' </summary>
-    Private Sub Main_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub Saver2_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Application.Exit()
     End Sub
     
-    Private Sub Main_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Saver2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' And binds tighter than Or; the point is stored when empty (a real 0,0 counts as empty)
         ' or unchanged, and a move elsewhere ends the application.
         If (MouseXY.IsEmpty Or MouseXY.X = e.X And MouseXY.Y = e.Y) Then
