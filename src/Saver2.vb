@@ -202,7 +202,7 @@ Public Class Saver2
         g = Graphics.FromImage(source)
         g.Clear(Color.Transparent)
         ' The remap turns magenta pixels transparent in this copy.
-        g.DrawImage(loadimg, New Rectangle(0, 0, loadimg.Width, loadimg.Height), 0.0F, 0.0F, CSng(loadimg.Width), CSng(loadimg.Height), GraphicsUnit.Pixel, attributes)
+        g.DrawImage(loadimg, New Rectangle(0, 0, loadimg.Width, loadimg.Height), 0, 0, loadimg.Width, loadimg.Height, GraphicsUnit.Pixel, attributes)
         g.Dispose()
         sourceflip = New Bitmap(loadimg.Width, loadimg.Height, Imaging.PixelFormat.Format32bppPArgb)
         g = Graphics.FromImage(sourceflip)
